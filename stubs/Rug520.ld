@@ -1,0 +1,1 @@
+"_RugCalc@64" = RugCalc;
