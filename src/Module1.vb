@@ -30,7 +30,7 @@ Module Module1
         Dim iRugHier As Integer
         Dim iRugMax As Integer
         Dim iAdlSum As Integer
-        Dim lsRet As Integer
+        Dim iRet As Integer
         Dim iErr As Integer
         ' Bounds 0 To 58 give 59 weights. The library receives only a pointer, with no count, so
         ' this size must stay fixed.
@@ -39,7 +39,7 @@ Module Module1
         Dim sDllVersion As String
         ' The record goes to the library as a byte-for-byte buffer, so its exact length and
         ' character positions are what the library sees.
-        Dim sMDSrecord As String = "B0OM1996090119960907                2.0B 2.0B               RUGS01                                                                           3           FIRSTNAME   MM3PI TESTREC 1    SUF1194401011100000001000000000001111111111111111222222222222              00420040818-0-----000001----------------------0         01     200408201000000010001000001000000111S 200408250         1            000000000010000001000000000001111000000000000010000001000000010000000000000000000000000000000000001000000010001-00000000000000000000000000000000000000010000010000010000000100000000010000000000000000000000000000000000000000000010000000000001                                   00000000000000010           000010001000165145000001000000001  0000001000000000000001000000000100000011110000001000000000000100000000000000000000000000000100000000000000000000000000000010000000000000000000000000000000020040901          04                                                                                                                                                                                                                                                                                                          00000       00000PA107PA107PA1PA1    0.5900    0.5900D0108PA1PA1    0.5100    0.5100D0207PA1PA1    1.0000    1.0000C0309 40                                                                                                                                                                                                                                                                                                                                                                                                                                                                            PA108       PA108         %"
+        Dim sMdsRecord As String = "B0OM1996090119960907                2.0B 2.0B               RUGS01                                                                           3           FIRSTNAME   MM3PI TESTREC 1    SUF1194401011100000001000000000001111111111111111222222222222              00420040818-0-----000001----------------------0         01     200408201000000010001000001000000111S 200408250         1            000000000010000001000000000001111000000000000010000001000000010000000000000000000000000000000000001000000010001-00000000000000000000000000000000000000010000010000010000000100000000010000000000000000000000000000000000000000000010000000000001                                   00000000000000010           000010001000165145000001000000001  0000001000000000000001000000000100000011110000001000000000000100000000000000000000000000000100000000000000000000000000000010000000000000000000000000000000020040901          04                                                                                                                                                                                                                                                                                                          00000       00000PA107PA107PA1PA1    0.5900    0.5900D0108PA1PA1    0.5100    0.5100D0207PA1PA1    1.0000    1.0000C0309 40                                                                                                                                                                                                                                                                                                                                                                                                                                                                            PA108       PA108         %"
 
         Dim sRehabType As String = "other"
         Dim sModel As String = "34"
@@ -115,12 +115,12 @@ Module Module1
 
         ' Passing element 0 ByRef hands the library the address of the whole contiguous array, not
         ' a single value.
-        lsRet = RugCalc(sMDSrecord, sRehabType, sModel, iQuarterlyFlag, _
-                        nCmiArray(0), sRugHier, sRugMax, _
-                        iRugHier, iRugMax, _
-                        nCmiValueHier, nCmiValueMax, _
-                        iAdlSum, iCpsCode, _
-                        sRugsVersion, sDllVersion, iErr)
+        iRet = RugCalc(sMdsRecord, sRehabType, sModel, iQuarterlyFlag, _
+                       nCmiArray(0), sRugHier, sRugMax, _
+                       iRugHier, iRugMax, _
+                       nCmiValueHier, nCmiValueMax, _
+                       iAdlSum, iCpsCode, _
+                       sRugsVersion, sDllVersion, iErr)
 
         Console.WriteLine("Result after call RugCala")
         Console.WriteLine("sRugHier = " & sRugHier)
