@@ -4,13 +4,12 @@
 #include <string.h>
 
 static const char *groups = "RADRACRABRAASE3SE2SE1SSCSSBSSACC2CC1CB2CB1CA2CA1IB2IB1IA2IA1"
-                            "BB2BB1BA2BA1PE2PE1PD2PD1PC2PC1PB2PB1PA2PA1";
+                            "BB2BB1BA2BA1PE2PE1PD2PD1PC2PC1PB2PB1PA2PA1BC1";
 
-/* A group's place in the weight table: 24 onward in the order above, BC1 at 58, -1 if unknown. */
+/* A group's place in the weight table: 24 onward in the order above (BC1 at 58), -1 if unknown. */
 static int groupNumber(const char *group)
 {
     int i;
-    if (strncmp(group, "BC1", 3) == 0) return 58;
     for (i = 0; groups[i * 3]; i++)
         if (strncmp(groups + i * 3, group, 3) == 0) return 24 + i;
     return -1;
